@@ -164,7 +164,7 @@ Public Class Cristal
                         Select Case myDestino
                             Case TipoDestino.Ecran
                                 cResult = To_Ecran()
-                            Case TipoDestino.Impressora
+                            Case TipoDestino.Impressora, TipoDestino.Impressora_Directa
                                 cResult = To_Printer()
                             Case TipoDestino.Pdf
                                 cResult = To_PDF()
@@ -1050,6 +1050,7 @@ Public Class Cristal
         Pdf = 3
         Excell = 4
         Word = 5
+        Impressora_Directa = 6
     End Enum
 
 #End Region
