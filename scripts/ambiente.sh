@@ -1,0 +1,25 @@
+# Prepara a máquina (Debian): Mono, Xvfb, a fila CUPS "Etiquetas" (cups-pdf) e o .NET SDK para compilar.
+# Usa-se com "source" a partir dos outros scripts.
+set -e
+PACOTES="mono-complete xvfb xauth cups printer-driver-cups-pdf poppler-utils locales"
+if ! dpkg -s $PACOTES >/dev/null 2>&1; then
+  apt-get update -qq
+  DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $PACOTES >/dev/null
+fi
+# pt_PT.UTF-8: o fator de preço escreve-se com vírgula
+if ! locale -a | grep -qi '^pt_PT.utf8$'; then
+  sed -i 's/^# *pt_PT.UTF-8/pt_PT.UTF-8/' /etc/locale.gen && locale-gen >/dev/null
+fi
+# a impressora: cupsd e uma fila cups-pdf que escreve cada trabalho em PDF em ~/PDF
+pgrep -x cupsd >/dev/null || cupsd
+for i in $(seq 20); do lpstat -r >/dev/null 2>&1 && break; sleep 0.5; done
+lpstat -p Etiquetas >/dev/null 2>&1 || lpadmin -p Etiquetas -E -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null
+lpadmin -d Etiquetas
+# o ecrã: Xvfb, se não houver um
+if [ -z "$DISPLAY" ]; then
+  export DISPLAY=:99
+  pgrep -f "Xvfb :99" >/dev/null || (Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 &)
+  sleep 1
+fi
+export MONO_IOMAP=all
+set +e
