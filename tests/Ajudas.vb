@@ -53,3 +53,61 @@ Public Module Janela
     End Sub
 
 End Module
+
+''' <summary>
+''' O substituto do SQL Server, arrancado uma vez numa porta livre com o esquema de isi_Etiquetas e
+''' os dados do Sage 100C; o seu registo de instruções fica em Registo.
+''' </summary>
+Public Module Servidor
+
+    Public ReadOnly Registo As New Text.StringBuilder
+    Private ReadOnly iPorta As Integer = Arranca()
+
+    Public ReadOnly Property Ligacao As String
+        Get
+            Return "Data Source=127.0.0.1," & iPorta & ";Initial Catalog=SAGE;User ID=sa;Password=sa"
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Um ficheiro INI cuja secção [SQL] aponta para o substituto.
+    ''' </summary>
+    Public Function Ini() As String
+        Dim sIni As String = IO.Path.GetTempFileName
+        IO.File.WriteAllText(sIni, "[SQL]" & vbLf & "Servidor=127.0.0.1," & iPorta & vbLf & "Empresa=SAGE" & vbLf & "Username=sa" & vbLf & "Password=sa" & vbLf)
+        Return sIni
+    End Function
+
+    Public Function Tabela(ByVal sSql As String) As DataTable
+        Return New LorveNo_21_bd.AcessoDados With {.ConectionString = Ligacao}.DataTable_Get(sSql)
+    End Function
+
+    Private Function Arranca() As Integer
+        Dim oLivre As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        oLivre.Start()
+        Dim iLivre As Integer = CType(oLivre.LocalEndpoint, Net.IPEndPoint).Port
+        oLivre.Stop()
+        Dim sPasta As String = IO.Path.GetDirectoryName(GetType(Servidor).Assembly.Location)
+        Dim oInfo As New ProcessStartInfo("mono", String.Format("""{0}"" {1} ""{2}isi_Etiquetas.sql"" ""{2}sage100c.sql""", IO.Path.Combine(sPasta, "SqlServer.exe"), iLivre, Impressora.Dados)) With {
+            .UseShellExecute = False, .RedirectStandardError = True}
+        Dim oProcesso As Process = Process.Start(oInfo)
+        AddHandler oProcesso.ErrorDataReceived, Sub(s, e)
+                                                    SyncLock Registo
+                                                        Registo.AppendLine(e.Data)
+                                                    End SyncLock
+                                                End Sub
+        oProcesso.BeginErrorReadLine()
+        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() oProcesso.Kill()
+        For i = 1 To 100
+            Try
+                Using oCliente As New Net.Sockets.TcpClient("127.0.0.1", iLivre)
+                End Using
+                Return iLivre
+            Catch ex As Net.Sockets.SocketException
+                Threading.Thread.Sleep(100)
+            End Try
+        Next
+        Throw New Exception("O substituto do SQL Server não arrancou: " & Registo.ToString)
+    End Function
+
+End Module

@@ -83,6 +83,27 @@ Public Class CristalTestes
     End Sub
 
     <Fact>
+    Public Sub ExtraiMapa_ValorPorDefeitoEListasDeSelects()
+        Dim sPdf As String = IO.Path.GetTempFileName
+        Dim oMapa = NovoMapa("Lista.rpt", "Teste.ini", Cristal.TipoDestino.Pedir)
+        oMapa.Connection = Servidor.Ligacao
+        oMapa.FicheiroPDF = sPdf
+        oMapa.ParametrosLIvres.AddRange({"", "CAMISOLA"})
+        Dim sLidos As New List(Of String)
+        Janela.Responde(Sub(f)
+                            Dim tb = CType(f.Controls("tb_00Nome"), TextBox)
+                            sLidos.Add(tb.Text)
+                            sLidos.Add(String.Join(",", tb.AutoCompleteCustomSource.Cast(Of String)))
+                            sLidos.Add(String.Join(",", CType(f.Controls("cb_01Codigo"), ComboBox).Items.Cast(Of String)))
+                            CType(f.Controls("bt_PDF"), Button).PerformClick()
+                        End Sub)
+        Assert.True(oMapa.ExtraiMapa())
+        Assert.Equal({"Caneta azul", "CANETA,LIVRO,PAO,SELO,VELHO,CAMISOLA",
+                      "CAMISOLA-AZ-S,CAMISOLA-AZ-M,CAMISOLA-AZ-L,CAMISOLA-VM-S,CAMISOLA-VM-M,CAMISOLA-VM-L"}, sLidos)
+        Assert.Contains("01Codigo: CAMISOLA-AZ-S", IO.File.ReadAllText(sPdf))
+    End Sub
+
+    <Fact>
     Public Sub Ini_LeSeccoesEChavesSemDistinguirMaiusculas()
         Dim oIni As New LorveNo_21_ini.ini With {.FicheiroIni = Impressora.Dados & "Teste.ini"}
         Assert.Equal("TESTE", oIni.Ler("SQL", "empresa"))
