@@ -118,7 +118,7 @@ Public Class EtiquetaPorDocumento
         End With
     End Sub
     Private Sub EtiquetaPorDocumento_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim oIni As New INFisi_21_ini.ini
+        Dim oIni As New LorveNo_21_ini.ini
         ' Tag holds the INI file path. It is used here and passed again to the print component.
         oIni.FicheiroIni = Me.Tag
         myCs = oIni.Get_ConnectionString("SQL")

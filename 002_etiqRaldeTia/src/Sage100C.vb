@@ -1,4 +1,4 @@
-Imports INFisi_21_bd
+Imports LorveNo_21_bd
 
 Public Class Sage100C
 

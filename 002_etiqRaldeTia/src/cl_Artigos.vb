@@ -1,4 +1,4 @@
-Imports INFisi_21_bd
+Imports LorveNo_21_bd
 ''' <summary>
 ''' Builds SQL text by filling the templates below with String.Format. Text values go inside quoted
 ''' literals, so their single quotes are doubled first.
@@ -30,10 +30,10 @@ Public Class cl_Artigos
                                   ORDER BY Vertical.POSIMP, Horizontal.POSIMP"
 
     ''' <summary>
-    ''' Returns the same first five columns as sql_TamCor, with empty colour and size, for an
-    ''' article without sizes and colours. {2} becomes a fixed price factor.
+    ''' Returns the same columns as sql_TamCor, with empty colour and size, for an article without
+    ''' sizes and colours. Preco is PVP3_COM_IVA times the price factor in {2}.
     ''' </summary>
-    Const slq_Artigo As String = "SELECT CODIGO as Código, NOME as Descrição, '' AS Cor, '' AS Tamanho, {1} AS Etiquetas, cast({2} as money) as [Fator Preço] FROM ARTIGOS WHERE (CODIGO = N'{0}')"
+    Const slq_Artigo As String = "SELECT CODIGO as Código, NOME as Descrição, '' AS Cor, '' AS Tamanho, {1} AS Etiquetas, cast(PVP3_COM_IVA * {2} as money) as Preco FROM ARTIGOS WHERE (CODIGO = N'{0}')"
 
     ''' <summary>
     ''' Each method opens its own AcessoDados with this value, so it must be set before any call.
