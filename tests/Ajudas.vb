@@ -28,7 +28,7 @@ Public Module Impressora
     End Function
 
     Private Function Texto(ByVal sPdf As String) As String
-        Dim oInfo As New ProcessStartInfo("pdftotext", """" & sPdf & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Dim oInfo As New ProcessStartInfo("pdftotext", """" & sPdf & """ -") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
         Using oProcesso = Process.Start(oInfo)
             Return oProcesso.StandardOutput.ReadToEnd
         End Using
