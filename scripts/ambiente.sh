@@ -1,6 +1,5 @@
 # Prepara a máquina (Debian): Mono, Xvfb, a fila CUPS "Etiquetas" (cups-pdf) e o .NET SDK para compilar.
 # Usa-se com "source" a partir dos outros scripts.
-set -e
 PACOTES="mono-complete xvfb xauth cups printer-driver-cups-pdf poppler-utils locales"
 if ! dpkg -s $PACOTES >/dev/null 2>&1; then
   apt-get update -qq
@@ -12,7 +11,7 @@ if ! locale -a | grep -qi '^pt_PT.utf8$'; then
 fi
 # a impressora: cupsd e uma fila cups-pdf que escreve cada trabalho em PDF em ~/PDF
 pgrep -x cupsd >/dev/null || cupsd
-for i in $(seq 20); do lpstat -r >/dev/null 2>&1 && break; sleep 0.5; done
+for i in $(seq 40); do lpstat -r 2>/dev/null | grep -q "is running" && break; sleep 0.5; done
 lpstat -p Etiquetas >/dev/null 2>&1 || lpadmin -p Etiquetas -E -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null
 lpadmin -d Etiquetas
 # o ecrã: Xvfb, se não houver um
@@ -22,4 +21,3 @@ if [ -z "$DISPLAY" ]; then
   sleep 1
 fi
 export MONO_IOMAP=all
-set +e

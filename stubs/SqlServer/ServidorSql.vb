@@ -288,7 +288,8 @@ Module ServidorSql
         Dim tTipos(rd.FieldCount - 1) As Type
         For i = 0 To rd.FieldCount - 1
             Dim sDeclarado As String = rd.GetDataTypeName(i).ToLower
-            Dim lValores = lLinhas.Select(Function(l) l(i)).Where(Function(v) Not IsDBNull(v)).ToList
+            Dim iColuna As Integer = i
+            Dim lValores = lLinhas.Select(Function(l) l(iColuna)).Where(Function(v) Not IsDBNull(v)).ToList
             If sDeclarado.Contains("char") OrElse sDeclarado.Contains("text") Then
                 tTipos(i) = GetType(String)
             ElseIf sDeclarado.Contains("money") OrElse sDeclarado.Contains("dec") OrElse sDeclarado.Contains("num") OrElse sDeclarado.Contains("float") OrElse sDeclarado.Contains("real") OrElse sDeclarado.Contains("double") Then
