@@ -10,8 +10,11 @@ if ! locale -a | grep -qi '^pt_PT.utf8$'; then
   sed -i 's/^# *pt_PT.UTF-8/pt_PT.UTF-8/' /etc/locale.gen && locale-gen >/dev/null
 fi
 # a impressora: cupsd e uma fila cups-pdf que escreve cada trabalho em PDF em ~/PDF
-pgrep -x cupsd >/dev/null || cupsd
-for i in $(seq 40); do lpstat -r 2>/dev/null | grep -q "is running" && break; sleep 0.5; done
+for i in $(seq 40); do
+  lpstat -r 2>/dev/null | grep -q "is running" && break
+  pgrep -x cupsd >/dev/null || cupsd
+  sleep 0.5
+done
 lpstat -p Etiquetas >/dev/null 2>&1 || lpadmin -p Etiquetas -E -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null
 lpadmin -d Etiquetas
 # o ecrã: Xvfb, se não houver um
