@@ -108,10 +108,7 @@ Namespace Syncfusion.Windows.Forms.Grid.Grouping
             myGrelha = oGrelha
         End Sub
 
-        Public Property DefaultRecordRowHeight As Integer
-            Get
-                Return myGrelha.RowTemplate.Height
-            End Get
+        Public WriteOnly Property DefaultRecordRowHeight As Integer
             Set(ByVal value As Integer)
                 myGrelha.RowTemplate.Height = value
             End Set
@@ -138,28 +135,19 @@ Namespace Syncfusion.Windows.Forms.Grid.Grouping
             myGrelha = oGrelha
         End Sub
 
-        Public Property AllowEdit As Boolean
-            Get
-                Return Not myGrelha.ReadOnly
-            End Get
+        Public WriteOnly Property AllowEdit As Boolean
             Set(ByVal value As Boolean)
                 myGrelha.ReadOnly = Not value
             End Set
         End Property
 
-        Public Property AllowNew As Boolean
-            Get
-                Return myGrelha.AllowUserToAddRows
-            End Get
+        Public WriteOnly Property AllowNew As Boolean
             Set(ByVal value As Boolean)
                 myGrelha.AllowUserToAddRows = value
             End Set
         End Property
 
-        Public Property AllowRemove As Boolean
-            Get
-                Return myGrelha.AllowUserToDeleteRows
-            End Get
+        Public WriteOnly Property AllowRemove As Boolean
             Set(ByVal value As Boolean)
                 myGrelha.AllowUserToDeleteRows = value
             End Set
@@ -197,28 +185,19 @@ Namespace Syncfusion.Windows.Forms.Grid.Grouping
             myColuna = oColuna
         End Sub
 
-        Public Property [ReadOnly] As Boolean
-            Get
-                Return myColuna.ReadOnly
-            End Get
+        Public WriteOnly Property [ReadOnly] As Boolean
             Set(ByVal value As Boolean)
                 myColuna.ReadOnly = value
             End Set
         End Property
 
-        Public Property Width As Integer
-            Get
-                Return myColuna.Width
-            End Get
+        Public WriteOnly Property Width As Integer
             Set(ByVal value As Integer)
                 myColuna.Width = value
             End Set
         End Property
 
-        Public Property MaxLength As Integer
-            Get
-                Return CType(myColuna, DataGridViewTextBoxColumn).MaxInputLength
-            End Get
+        Public WriteOnly Property MaxLength As Integer
             Set(ByVal value As Integer)
                 CType(myColuna, DataGridViewTextBoxColumn).MaxInputLength = value
             End Set
@@ -242,20 +221,13 @@ Namespace Syncfusion.Windows.Forms.Grid.Grouping
             myEstilo = oEstilo
         End Sub
 
-        Public Property HorizontalAlignment As GridHorizontalAlignment
-            Get
-                Return If(myEstilo.Alignment = DataGridViewContentAlignment.MiddleRight, GridHorizontalAlignment.Right,
-                          If(myEstilo.Alignment = DataGridViewContentAlignment.MiddleCenter, GridHorizontalAlignment.Center, GridHorizontalAlignment.Left))
-            End Get
+        Public WriteOnly Property HorizontalAlignment As GridHorizontalAlignment
             Set(ByVal value As GridHorizontalAlignment)
                 myEstilo.Alignment = {DataGridViewContentAlignment.MiddleLeft, DataGridViewContentAlignment.MiddleCenter, DataGridViewContentAlignment.MiddleRight}(value)
             End Set
         End Property
 
-        Public Property Format As String
-            Get
-                Return myEstilo.Format
-            End Get
+        Public WriteOnly Property Format As String
             Set(ByVal value As String)
                 myEstilo.Format = value
             End Set
