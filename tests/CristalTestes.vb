@@ -22,8 +22,9 @@ Public Class CristalTestes
     End Sub
 
     <Fact>
-    Public Sub ExecutaMapa_ImpressoraDirecta_ImprimeNaFilaCups()
-        Dim oMapa = NovoMapa("Etiqueta.rpt", "Teste.ini", Cristal.TipoDestino.Impressora_Directa)
+    Public Sub ExecutaMapa_Impressora_ImprimeNaFilaCups()
+        ' Impressora_Directa passa pelo crPrint.Imprime (EtiqPrintTestes)
+        Dim oMapa = NovoMapa("Etiqueta.rpt", "Teste.ini", Cristal.TipoDestino.Impressora)
         oMapa.ParametrosLIvres.Add("{lote-impresso}")
         Dim oResultado = Impressora.Imprime(Function() oMapa.ExecutaMapa(), "{lote-impresso}")
         Assert.True(oResultado.bResult, oResultado.sMensagemErro)
