@@ -31,6 +31,17 @@ Public Class CristalTestes
     End Sub
 
     <Fact>
+    Public Sub ExecutaMapa_ImpressoraADefinirComODialogoCancelado_NaoImprime()
+        Dim oMapa = NovoMapa("Etiqueta.rpt", "Teste.ini", Cristal.TipoDestino.Impressora)
+        oMapa.PodeMudarImpressora = True
+        oMapa.ParametrosLIvres.Add("{lote-cancelado}")
+        Janela.Responde(Sub(f) f.Close())
+        Dim oResultado = oMapa.ExecutaMapa()
+        Assert.False(oResultado.bResult)
+        Assert.Equal("Cancelado pelo utilizador", oResultado.sMensagemErro)
+    End Sub
+
+    <Fact>
     Public Sub ExecutaMapa_Ecran_MostraOMapaNoVisualizador()
         Dim oMapa = NovoMapa("Etiqueta.rpt", "Teste.ini", Cristal.TipoDestino.Ecran)
         oMapa.ParametrosLIvres.Add("{lote-ecran}")

@@ -265,6 +265,7 @@ Public Class Cristal
                         Return False
                     End If
                 Else
+                    RaiseEvent Mapa_Termina(False)
                     Return False
                 End If
             Else
@@ -552,6 +553,7 @@ Public Class Cristal
         oJanela.ShowDialog()
         ' set parameters to cristal
         If oJanela.saida = -1 Then
+            oJanela.Dispose()
             Return False
         Else
 
@@ -692,6 +694,7 @@ Public Class Cristal
             Next
 
             myDestino = oJanela.saida
+            oJanela.Dispose()
             oJanela = Nothing
 
         End If
@@ -732,7 +735,7 @@ Public Class Cristal
                             parameterField.CurrentValues.AddValue(Val(ParametrosLIvres(inum - 1)))
                         Else
                             ' se o sql pedir minimos mas com 1 unico registo o mapa pede números mas como parametros únicos
-                            For Each cRowParam In Tmapas_parametros
+                            For Each cRowParam In If(Tmapas_parametros, New DataRow() {})
 
                                 parameterField.CurrentValues.AddValue(cRowParam("vNumero"))
                             Next
@@ -909,7 +912,7 @@ Public Class Cristal
             Dim SaveFd As New SaveFileDialog
             SaveFd.AddExtension = True
             SaveFd.DefaultExt = ".xlsx"
-            SaveFd.Filter = "Ficheiro Excel|.xlxs"
+            SaveFd.Filter = "Ficheiro Excel|*.xlsx"
             SaveFd.FilterIndex = 0
             SaveFd.RestoreDirectory = True
             SaveFd.FileName = myMapa.SummaryInfo.ReportTitle.ToString & ".xlsx"
@@ -968,7 +971,11 @@ Public Class Cristal
 
             If myPodeMudarImpressora Then
                 Dim printDlg As New PrintDialog
-                printDlg.ShowDialog()
+                If printDlg.ShowDialog() <> DialogResult.OK Then
+                    cResult.bResult = False
+                    cResult.sMensagemErro = "Cancelado pelo utilizador"
+                    Return cResult
+                End If
                 PrinterSettings.PrinterName = printDlg.PrinterSettings.PrinterName
                 pageSettings.PrinterSettings = printDlg.PrinterSettings
             Else
@@ -996,7 +1003,7 @@ Public Class Cristal
             Dim SaveFd As New SaveFileDialog
             SaveFd.AddExtension = True
             SaveFd.DefaultExt = ".docx"
-            SaveFd.Filter = "Ficheiro Word|.docx"
+            SaveFd.Filter = "Ficheiro Word|*.docx"
             SaveFd.FilterIndex = 0
             SaveFd.RestoreDirectory = True
             ' Sugere um nome para o ficheiro se baseado no titulo do Report
@@ -1010,7 +1017,7 @@ Public Class Cristal
                 cResult.bResult = True
                 cResult.sMensagemErro = ""
             Else
-                cResult.bResult = True
+                cResult.bResult = False
                 cResult.sMensagemErro = "Utilizador Cancelou"
                 ' fecha o mapa
                 myMapa.Close()
