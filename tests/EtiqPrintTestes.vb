@@ -14,6 +14,10 @@ Public Class EtiqPrintTestes
         Assert.True(Impressora.Imprime(Function() oEtiq.Imprime(Impressora.Dados & "Etiqueta.rpt", Impressora.Fila, "x"), "{" & oEtiq.Etiq_Id & "}"))
         Assert.Equal(0, Servidor.Tabela("SELECT Guid FROM isi_Etiquetas WHERE Guid = N'" & oEtiq.Etiq_Id & "'").Rows.Count)
         Assert.Contains("delete FROM isi_Etiquetas WHERE (Guid = '" & oEtiq.Etiq_Id & "')", Servidor.Registo.ToString)
+
+        ' sem o modelo a impressão falha: o aviso aparece e o resultado é falso
+        Janela.Responde(Sub(f) f.Close())
+        Assert.False(oEtiq.Imprime(Impressora.Dados & "NaoExiste.rpt", Impressora.Fila, "x"))
     End Sub
 
 End Class

@@ -83,7 +83,7 @@ Public Class crPrint
             ' table.
             Etiqueta_del()
         End If
-        Return True
+        Return wResult.bResult
     End Function
 
 End Class
