@@ -75,9 +75,10 @@ Public Class EtiqRaldeTiaTestes
             f.Show()
             Dim cbTipoDoc = Controlo(Of MultiColumnComboBox)(f, "cbTipoDoc")
             Assert.Equal({"FA", "GR"}, CType(cbTipoDoc.DataSource, DataTable).Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString))
-            cbTipoDoc.SelectedValue = "GR"
-            cbTipoDoc.SelectedValue = "FA"
-            Controlo(Of MultiColumnComboBox)(f, "cbSerie").SelectedValue = "2"
+            ' a série da fatura, o tipo que vem escolhido ao abrir
+            Dim cbSerie = Controlo(Of MultiColumnComboBox)(f, "cbSerie")
+            Assert.Equal("1", cbSerie.SelectedValue)
+            cbSerie.SelectedValue = "2"
             Escreve(f, "tb_numero", "1", "tb_ano")
             Escreve(f, "tb_ano", "2026", "tb_Acrescimo")
             Escreve(f, "tb_Acrescimo", "1", "tb_Fator")
@@ -88,6 +89,41 @@ Public Class EtiqRaldeTiaTestes
             Dim sLote = Imprime(f)
             Assert.Equal(8, sLote.Length)
             Assert.Equal({"@p0=G @p1=CANETA @p2=5 @p3=15.5", "@p0=G @p1=SELO @p2=1 @p3=11.95"}, {sLote(4), sLote(5)})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EtiquetaSimples_ContagemSemArtigoOuQueNaoENumero_NaoConstroiAGrelha()
+        Using f As New EtiquetaSimples With {.Tag = Servidor.Ini}
+            f.Show()
+            Dim oGrelha = Controlo(Of GridGroupingControl)(f, "Grelha")
+            Escreve(f, "tb_NumeroEtiquetas", "2", "Tb_Codigo")
+            Assert.Null(oGrelha.DataSource)
+            Escreve(f, "Tb_Codigo", "CANETA", "tb_NumeroEtiquetas")
+            Escreve(f, "tb_NumeroEtiquetas", "dois", "Tb_Codigo")
+            Assert.Null(oGrelha.DataSource)
+            Assert.Same(Controlo(Of Control)(f, "tb_NumeroEtiquetas"), f.ActiveControl)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Imprimir_ContagemApagadaNaGrelha_FormularioVoltaAFicarActivo()
+        Using f As New EtiquetaSimples With {.Tag = Servidor.Ini}
+            f.Show()
+            Escreve(f, "Tb_Codigo", "CANETA", "tb_NumeroEtiquetas")
+            Escreve(f, "tb_NumeroEtiquetas", "2", "Tb_Codigo")
+            Controlo(Of GridGroupingControl)(f, "Grelha").Rows(0).Cells("Etiquetas").Value = DBNull.Value
+            Assert.Throws(Of InvalidCastException)(Sub() Controlo(Of Button)(f, "bt_Imprimir").PerformClick())
+            Assert.True(f.Enabled)
+        End Using
+        Using f As New EtiquetaPorDocumento With {.Tag = Servidor.Ini}
+            f.Show()
+            Escreve(f, "tb_numero", "1", "tb_ano")
+            Escreve(f, "tb_ano", "2026", "tb_Acrescimo")
+            Escreve(f, "tb_Acrescimo", "0", "tb_Fator")
+            Controlo(Of GridGroupingControl)(f, "Grelha").Rows(0).Cells("Etiquetas").Value = DBNull.Value
+            Assert.Throws(Of InvalidCastException)(Sub() Controlo(Of Button)(f, "bt_Imprimir").PerformClick())
+            Assert.True(f.Enabled)
         End Using
     End Sub
 

@@ -10,7 +10,7 @@ Public Class EtiquetaPorDocumento
 
     ''' <summary>
     ''' While True, PreencheSerie does nothing, so the SelectedIndex = 0 set during LimpaForm does
-    ''' not load the series list.
+    ''' not load the series list; LimpaForm loads it once at its end.
     ''' </summary>
     Private Loading As Boolean = False
     Private myCs As String = String.Empty
@@ -87,13 +87,13 @@ Public Class EtiquetaPorDocumento
         ' executable's folder. Imprimir builds the same path.
         Dim CurrentDir As String = IO.Directory.GetCurrentDirectory() + "\mapas"
         Dim Folder As New System.IO.DirectoryInfo(CurrentDir)
-        Dim Filavailability() As FileInfo = Folder.GetFiles("*.rpt")
+        Dim Filavailability() As FileInfo = If(Folder.Exists, Folder.GetFiles("*.rpt"), New FileInfo() {})
         Cb_Modelos.Items.Clear()
         Dim inFiles As FileInfo
         For Each inFiles In Filavailability
             Me.Cb_Modelos.Items.Add(inFiles.Name)
         Next
-        Me.Cb_Modelos.SelectedIndex = 0
+        If Cb_Modelos.Items.Count > 0 Then Me.Cb_Modelos.SelectedIndex = 0
     End Sub
     Private Sub PreencheSerie()
         If Loading = False Then
@@ -138,6 +138,7 @@ Public Class EtiquetaPorDocumento
         tb_Acrescimo.Text = ""
         Grelha.DataSource = Nothing
         Loading = False
+        PreencheSerie()
     End Sub
 
     Private Sub Imprimir(sender As Object, e As EventArgs) Handles bt_Imprimir.Click
@@ -145,23 +146,26 @@ Public Class EtiquetaPorDocumento
             Dim oDT As DataTable
             ' The form stays disabled until printing returns, so it cannot be clicked twice.
             Me.Enabled = False
-            oDT = Grelha.DataSource
-            Dim oEtiq As New EtiqPrint.crPrint With {
-                .ConnectionString = myCs,
-                .FicheiroIni = Me.Tag
-            }
-            Dim codigo As String = String.Empty
-            ' Each Etiqueta_Add gets the code returned by the previous call, so all rows end up in
-            ' one batch that Imprime prints.
-            For Each LinhaDoc As DataRow In oDT.Rows
-                codigo = oEtiq.Etiqueta_Add(codigo, LinhaDoc("Código").ToString, LinhaDoc("Etiquetas"), CDbl(LinhaDoc("Preco")))
-            Next
-            Dim enderecoModeloEtiqueta As String = IO.Directory.GetCurrentDirectory() + "\mapas\" + Cb_Modelos.Text
-            oEtiq.Imprime(enderecoModeloEtiqueta, cb_Impressoras.Text.ToString, codigo)
-            oEtiq = Nothing
-            ' The grid is cleared and focus goes back to the number, ready for the next document.
-            Grelha.DataSource = Nothing
-            Me.Enabled = True
+            Try
+                oDT = Grelha.DataSource
+                Dim oEtiq As New EtiqPrint.crPrint With {
+                    .ConnectionString = myCs,
+                    .FicheiroIni = Me.Tag
+                }
+                Dim codigo As String = String.Empty
+                ' Each Etiqueta_Add gets the code returned by the previous call, so all rows end up in
+                ' one batch that Imprime prints.
+                For Each LinhaDoc As DataRow In oDT.Rows
+                    codigo = oEtiq.Etiqueta_Add(codigo, LinhaDoc("Código").ToString, LinhaDoc("Etiquetas"), CDbl(LinhaDoc("Preco")))
+                Next
+                Dim enderecoModeloEtiqueta As String = IO.Directory.GetCurrentDirectory() + "\mapas\" + Cb_Modelos.Text
+                oEtiq.Imprime(enderecoModeloEtiqueta, cb_Impressoras.Text.ToString, codigo)
+                oEtiq = Nothing
+                ' The grid is cleared and focus goes back to the number, ready for the next document.
+                Grelha.DataSource = Nothing
+            Finally
+                Me.Enabled = True
+            End Try
             tb_numero.Select()
         End If
     End Sub

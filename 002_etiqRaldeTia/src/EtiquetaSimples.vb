@@ -60,9 +60,10 @@ Public Class EtiquetaSimples
     Private Sub Tb_Codigo_Validated(sender As Object, e As EventArgs) Handles Tb_Codigo.Validated
     End Sub
     Private Sub Tb_Codigo_Validating(sender As Object, e As CancelEventArgs) Handles Tb_Codigo.Validating
-        ' A blank code does not cancel validation, so focus may leave the box while oRes and the
-        ' description keep their previous values.
+        ' A blank code does not cancel validation, so focus may leave the box while the description
+        ' keeps its previous value. oRes is cleared, so no grid is built for a blank code.
         If Tb_Codigo.Text.ToString.Trim = "" Then
+            oRes = Nothing
             Tb_Codigo.Select()
             Exit Sub
         End If
@@ -81,6 +82,13 @@ Public Class EtiquetaSimples
     Private Sub tb_NumeroEtiquetas_Validating(sender As Object, e As CancelEventArgs) Handles tb_NumeroEtiquetas.Validating
         ' A blank count is taken as 0 labels per line.
         If tb_NumeroEtiquetas.Text.ToString.Trim = "" Then tb_NumeroEtiquetas.Text = 0
+        ' A count that is not a number keeps focus in the box.
+        If Not IsNumeric(tb_NumeroEtiquetas.Text) Then
+            e.Cancel = True
+            Exit Sub
+        End If
+        ' No article validated yet, or its code was cleared.
+        If oRes Is Nothing Then Exit Sub
         Dim tb As DataTable
         ' Both tables must have Código, Descrição, Cor, Tamanho, Etiquetas and Preco columns,
         ' because DrawGrelha and printing look them up by name.
@@ -154,35 +162,38 @@ Public Class EtiquetaSimples
     End Sub
     Private Sub PreencheModelos()
         ' Templates are the .rpt files in "mapas" under the current directory. With no such file,
-        ' setting SelectedIndex to 0 throws.
+        ' none is selected.
         Dim strPath As String = Directory.GetCurrentDirectory & "\mapas"
         Dim di As New DirectoryInfo(strPath)
-        Dim diar1 As FileInfo() = di.GetFiles("*.rpt")
+        Dim diar1 As FileInfo() = If(di.Exists, di.GetFiles("*.rpt"), New FileInfo() {})
         Cb_Modelos.Items.Clear()
         For Each dra As FileInfo In diar1
             Cb_Modelos.Items.Add(dra.Name)
         Next
-        Cb_Modelos.SelectedIndex = 0
+        If Cb_Modelos.Items.Count > 0 Then Cb_Modelos.SelectedIndex = 0
     End Sub
     Private Sub bt_Imprimir_Click(sender As Object, e As EventArgs) Handles bt_Imprimir.Click
         If Grelha.DataSource Is Nothing Then Exit Sub
         Me.Enabled = False
-        Dim Dt As DataTable = Grelha.DataSource
-        Dim oEti As New EtiqPrint.crPrint
-        oEti.ConnectionString = myCs
-        oEti.FicheiroIni = Tag
-        Dim sEtis As String = String.Empty
-        ' Each call receives the string built so far and returns it extended by one line's code,
-        ' count and price.
-        For Each row As DataRow In Dt.Rows
-            sEtis = oEti.Etiqueta_Add(sEtis, row.Item("Código").ToString, CInt(row.Item("Etiquetas")), CDec(row.Item("Preco")))
-        Next
-        Dim s As String = Directory.GetCurrentDirectory() & "\mapas\" & Cb_Modelos.Text
-        oEti.Imprime(s, cb_Impressoras.Text.ToString, sEtis)
-        oEti = Nothing
-        ' Clearing the grid makes a further print exit early until a new count is validated.
-        Grelha.DataSource = Nothing
-        Me.Enabled = True
+        Try
+            Dim Dt As DataTable = Grelha.DataSource
+            Dim oEti As New EtiqPrint.crPrint
+            oEti.ConnectionString = myCs
+            oEti.FicheiroIni = Tag
+            Dim sEtis As String = String.Empty
+            ' Each call receives the string built so far and returns it extended by one line's code,
+            ' count and price.
+            For Each row As DataRow In Dt.Rows
+                sEtis = oEti.Etiqueta_Add(sEtis, row.Item("Código").ToString, CInt(row.Item("Etiquetas")), CDec(row.Item("Preco")))
+            Next
+            Dim s As String = Directory.GetCurrentDirectory() & "\mapas\" & Cb_Modelos.Text
+            oEti.Imprime(s, cb_Impressoras.Text.ToString, sEtis)
+            oEti = Nothing
+            ' Clearing the grid makes a further print exit early until a new count is validated.
+            Grelha.DataSource = Nothing
+        Finally
+            Me.Enabled = True
+        End Try
         Tb_Codigo.Select()
     End Sub
     Private Sub CalcularPreco(ByVal r As DataRow)
