@@ -44,6 +44,15 @@ Public Class EtiqRaldeTiaTestes
         Return sLote.Select(Function(l) Text.RegularExpressions.Regex.Replace(l.Replace(sGuid, "G"), "^INSERT.*VALUES \(@p0, @p1, @p2, @p3\) ", "")).ToArray
     End Function
 
+    ''' <summary>
+    ''' Apaga a contagem da primeira linha da grelha e carrega no Imprimir, que falha; o formulário volta a ficar activo.
+    ''' </summary>
+    Private Shared Sub ImprimeSemContagem(ByVal f As Form)
+        Controlo(Of GridGroupingControl)(f, "Grelha").Rows(0).Cells("Etiquetas").Value = DBNull.Value
+        Assert.Throws(Of InvalidCastException)(Sub() Controlo(Of Button)(f, "bt_Imprimir").PerformClick())
+        Assert.True(f.Enabled)
+    End Sub
+
     <Fact>
     Public Sub EtiquetaSimples_ArtigoComTamanhosECoresEArtigoSimples_ImprimeOsLotes()
         Using f As New EtiquetaSimples With {.Tag = Servidor.Ini}
@@ -112,18 +121,14 @@ Public Class EtiqRaldeTiaTestes
             f.Show()
             Escreve(f, "Tb_Codigo", "CANETA", "tb_NumeroEtiquetas")
             Escreve(f, "tb_NumeroEtiquetas", "2", "Tb_Codigo")
-            Controlo(Of GridGroupingControl)(f, "Grelha").Rows(0).Cells("Etiquetas").Value = DBNull.Value
-            Assert.Throws(Of InvalidCastException)(Sub() Controlo(Of Button)(f, "bt_Imprimir").PerformClick())
-            Assert.True(f.Enabled)
+            ImprimeSemContagem(f)
         End Using
         Using f As New EtiquetaPorDocumento With {.Tag = Servidor.Ini}
             f.Show()
             Escreve(f, "tb_numero", "1", "tb_ano")
             Escreve(f, "tb_ano", "2026", "tb_Acrescimo")
             Escreve(f, "tb_Acrescimo", "0", "tb_Fator")
-            Controlo(Of GridGroupingControl)(f, "Grelha").Rows(0).Cells("Etiquetas").Value = DBNull.Value
-            Assert.Throws(Of InvalidCastException)(Sub() Controlo(Of Button)(f, "bt_Imprimir").PerformClick())
-            Assert.True(f.Enabled)
+            ImprimeSemContagem(f)
         End Using
     End Sub
 
