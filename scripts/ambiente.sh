@@ -20,7 +20,12 @@ lpadmin -d Etiquetas
 # o ecrã: Xvfb, se não houver um
 if [ -z "$DISPLAY" ]; then
   export DISPLAY=:99
-  pgrep -f "Xvfb :99" >/dev/null || (Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 &)
-  sleep 1
+  if ! pgrep -f "Xvfb :99" >/dev/null; then
+    # o socket de um Xvfb que já acabou faria o ciclo abaixo julgá-lo pronto
+    rm -f /tmp/.X11-unix/X99
+    (Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 &)
+  fi
+  # espera que o Xvfb aceite ligações: o primeiro teste que abre uma janela falharia, e os outros com ele
+  for i in $(seq 40); do [ -S /tmp/.X11-unix/X99 ] && break; sleep 0.25; done
 fi
 export MONO_IOMAP=all
