@@ -21,8 +21,8 @@ lpadmin -d Etiquetas
 if [ -z "$DISPLAY" ]; then
   export DISPLAY=:99
   if ! pgrep -f "Xvfb :99" >/dev/null; then
-    # o socket de um Xvfb que já acabou faria o ciclo abaixo julgá-lo pronto
-    rm -f /tmp/.X11-unix/X99
+    # um Xvfb morto (e ainda por recolher) deixa o lock e o socket: o novo recusaria arrancar
+    rm -f /tmp/.X99-lock /tmp/.X11-unix/X99
     (Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 &)
   fi
   # espera que o Xvfb aceite ligações: o primeiro teste que abre uma janela falharia, e os outros com ele
