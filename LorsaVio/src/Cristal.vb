@@ -198,8 +198,6 @@ Public Class Cristal
 
     Public Function ExtraiMapa() As Boolean
 
-        Dim cResult As New cristal_Result
-
         Call ExisteMapa()
         RaiseEvent Mapa_Inicia()
         Try
@@ -326,12 +324,11 @@ Public Class Cristal
 
     Private Function CalculaValorPorDefeito(ByVal sValor As String) As String
         ' função que retorna um valor por defeito para um determinado parametro
-        Dim sAux As String = sValor
         Dim valorDefeito As String
 
         Try
 
-            Select Case sAux
+            Select Case sValor
                 Case ""
                     valorDefeito = ""
                 Case "PRIMEIRODIAANO"
@@ -432,8 +429,6 @@ Public Class Cristal
         End If
 
 
-        Dim dTempData1 As Date
-        Dim dTempData2 As Date
         Dim sTempValor As String = String.Empty
         Dim sTempValor1 As String = String.Empty
         Dim sTempLista As String = String.Empty
@@ -442,7 +437,6 @@ Public Class Cristal
 
         ' criar parametro constantes com a data de hoje
         Dim dominParam As Date = Now().Date
-        Dim domaxParam As Date = Now().Date
 
         ' Ler o ficheiro de parametros txt
         Dim iniJanela As LorveNo_21_ini.ini = New LorveNo_21_ini.ini
@@ -450,7 +444,6 @@ Public Class Cristal
         iniJanela.FicheiroIni = myPercursoMapa & myNomeParametros
 
         Dim n As Integer = 0
-        Dim sTempParamsJanela As String = String.Empty
         ' cursor que percorre os parametros do mapa
         Dim cParams As CrystalDecisions.Shared.ParameterField
         For n = 0 To myParametros.Count - 1
@@ -560,7 +553,6 @@ Public Class Cristal
             ' ler o formulário
             Dim sValorCampo As String = ""
             Dim sValorCampo1 As String = ""
-            Dim dataBooleanCampo As Date
             For Each parameterField As ParameterField In myMapa.ParameterFields
 
                 sValorCampo = ""
@@ -880,7 +872,6 @@ Public Class Cristal
     End Sub
 
     Private Function To_Ecran() As cristal_Result
-        Dim cResult As cristal_Result = New cristal_Result()
         Dim f As FrmVisu = New FrmVisu()
         Dim oResult As cristal_Result = New cristal_Result()
 
@@ -944,13 +935,9 @@ Public Class Cristal
     Private Function To_PDF() As cristal_Result
 
         Dim cResult As cristal_Result = New cristal_Result()
-        Dim temp_exportOptions As ExportOptions = New ExportOptions()
-        Dim temp_pdfRtfWordFormatOptions As PdfRtfWordFormatOptions = New PdfRtfWordFormatOptions()
-        Dim temp_diskFileDestinationOptions As DiskFileDestinationOptions = New DiskFileDestinationOptions()
-        'Configura as definições do documento
         Try
             'criar o PDF
-            myMapa.ExportToDisk(CrystalDecisions.[Shared].ExportFormatType.PortableDocFormat, myFicheiroPDF)
+            myMapa.ExportToDisk(ExportFormatType.PortableDocFormat, myFicheiroPDF)
             cResult.bResult = True
             cResult.sMensagemErro = ""
         Catch ex As Exception

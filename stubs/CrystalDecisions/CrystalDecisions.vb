@@ -39,15 +39,6 @@ Namespace CrystalDecisions.Shared
         ExcelWorkbook
     End Enum
 
-    Public Class ExportOptions
-    End Class
-
-    Public Class PdfRtfWordFormatOptions
-    End Class
-
-    Public Class DiskFileDestinationOptions
-    End Class
-
     Public Interface IConnectionInfo
         Sub SetConnection(ByVal server As String, ByVal database As String, ByVal user As String, ByVal password As String)
     End Interface
