@@ -27,19 +27,19 @@ Public Class Sage100C
     Public Function SerieLer(ByVal sDoc As String) As DataTable
         Dim obj As New AcessoDados
         obj.ConectionString = myConnectionstring
-        Dim myOct = String.Format(SeriesLer, Replace(sDoc, "'", "''"))
-        Return obj.DataTable_Get(myOct)
+        Dim sSql = String.Format(SeriesLer, Replace(sDoc, "'", "''"))
+        Return obj.DataTable_Get(sSql)
     End Function
     Public Function DocLer(ByVal sTpDoc As String, ByVal sSerie As String, ByVal iNumero As Integer, ByVal iAno As Integer, ByVal iNumeroEtiquetas As Integer, ByVal sFator As Double) As DataTable
         Dim obj As New AcessoDados With {.ConectionString = myConnectionstring}
         ' LinhasLer and RegimeIvaLer put number and series in different placeholder positions, so
         ' each call follows its own template's order.
-        Dim myOct = String.Format(LinhasLer, Replace(sTpDoc, "'", "''"), Replace(sSerie, "'", "''"), iNumero, iAno, iNumeroEtiquetas)
-        Dim dt As DataTable = obj.DataTable_Get(myOct)
+        Dim sSql = String.Format(LinhasLer, Replace(sTpDoc, "'", "''"), Replace(sSerie, "'", "''"), iNumero, iAno, iNumeroEtiquetas)
+        Dim dt As DataTable = obj.DataTable_Get(sSql)
 
         ' Ir buscar o regime de Iva a usar... 
-        myOct = String.Format(RegimeIvaLer, Replace(sTpDoc, "'", "''"), iNumero, Replace(sSerie, "'", "''"), iAno)
-        Dim dtIva As DataTable = obj.DataTable_Get(myOct)
+        sSql = String.Format(RegimeIvaLer, Replace(sTpDoc, "'", "''"), iNumero, Replace(sSerie, "'", "''"), iAno)
+        Dim dtIva As DataTable = obj.DataTable_Get(sSql)
 
         'Para cada Linha calcular o preço...
         For Each linha As DataRow In dt.Rows
@@ -56,8 +56,8 @@ Public Class Sage100C
     Private Function CalculaPreço(ByVal sCodigoArtigo As String, ByVal sFator As Decimal, ByVal dtIva As DataTable) As Decimal
         Dim obj As New AcessoDados
         obj.ConectionString = myConnectionstring
-        Dim myOct = String.Format(ArtigoLer, Replace(sCodigoArtigo, "'", "''"))
-        Dim dt As DataTable = obj.DataTable_Get(myOct)
+        Dim sSql = String.Format(ArtigoLer, Replace(sCodigoArtigo, "'", "''"))
+        Dim dt As DataTable = obj.DataTable_Get(sSql)
 
         Dim decPrecoCalculo As Decimal
         Dim decPreco As Decimal
@@ -68,7 +68,7 @@ Public Class Sage100C
         If dtIva.Rows(0).Item("Mercado") = 2 Then
             ' se o cliente for da Madeira não aplica IVA
             ' arrendonda para 0.5
-            If CDec(decPrecoCalculo Mod 1) <= 0.5 Then
+            If decPrecoCalculo Mod 1 <= 0.5 Then
                 ' Rounds within the whole unit: a fraction up to .50 gives .50, and anything above
                 ' gives .95. For example, 12.00 and 12.30 become 12.50, and 12.70 becomes 12.95.
                 decPreco = CDec(Int(decPrecoCalculo) + 0.5)
@@ -94,7 +94,7 @@ Public Class Sage100C
 
             ' For example, PVPSIVA 10 with factor 1.5 gives 15. At a rate of 23 that is 18.45,
             ' which rounds to 18.50.
-            If CDec(decPreco Mod 1) <= 0.5 Then
+            If decPreco Mod 1 <= 0.5 Then
                 decPreco = CDec(Int(decPreco) + 0.5)
             Else
                 decPreco = CDec(Int(decPreco) + 0.95)
