@@ -33,7 +33,7 @@ Public Class cl_Artigos
     ''' Returns the same columns as sql_TamCor, with empty colour and size, for an article without
     ''' sizes and colours. Preco is PVP3_COM_IVA times the price factor in {2}.
     ''' </summary>
-    Const slq_Artigo As String = "SELECT CODIGO as Código, NOME as Descrição, '' AS Cor, '' AS Tamanho, {1} AS Etiquetas, cast(PVP3_COM_IVA * {2} as money) as Preco FROM ARTIGOS WHERE (CODIGO = N'{0}')"
+    Const sql_Artigo As String = "SELECT CODIGO as Código, NOME as Descrição, '' AS Cor, '' AS Tamanho, {1} AS Etiquetas, cast(PVP3_COM_IVA * {2} as money) as Preco FROM ARTIGOS WHERE (CODIGO = N'{0}')"
 
     ''' <summary>
     ''' Each method opens its own AcessoDados with this value, so it must be set before any call.
@@ -162,7 +162,7 @@ Public Class cl_Artigos
     Public Function dtArtigo(ByVal sCodigo As String, ByVal iQuantas As Integer) As DataTable
         Dim obj As New AcessoDados
         obj.ConectionString = myConnectionstring
-        Dim mySql = String.Format(slq_Artigo, Replace(sCodigo, "'", "''"), iQuantas, 1)
+        Dim mySql = String.Format(sql_Artigo, Replace(sCodigo, "'", "''"), iQuantas, 1)
         Return obj.DataTable_Get(mySql)
     End Function
 
