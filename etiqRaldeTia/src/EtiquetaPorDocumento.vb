@@ -68,17 +68,14 @@ Public Class EtiquetaPorDocumento
     End Sub
     Private Sub PreencheImpressoras()
         Me.cb_Impressoras.Items.Clear()
-        Dim printerName As String
         ' A new PrintDocument starts on the system default printer, which is then preselected if
         ' it is among the installed printers.
-        Dim defaultPrinterName As New PrintDocument
-        printerName = defaultPrinterName.PrinterSettings.PrinterName
+        Dim printDoc As New PrintDocument
         Dim myPrinter As String
         For Each myPrinter In PrinterSettings.InstalledPrinters
-            printerName = myPrinter
-            cb_Impressoras.Items.Add(printerName)
-            If defaultPrinterName.PrinterSettings.PrinterName = printerName Then
-                cb_Impressoras.SelectedItem = defaultPrinterName.PrinterSettings.PrinterName
+            cb_Impressoras.Items.Add(myPrinter)
+            If printDoc.PrinterSettings.PrinterName = myPrinter Then
+                cb_Impressoras.SelectedItem = printDoc.PrinterSettings.PrinterName
             End If
         Next
     End Sub
@@ -87,11 +84,11 @@ Public Class EtiquetaPorDocumento
         ' executable's folder. Imprimir builds the same path.
         Dim CurrentDir As String = IO.Directory.GetCurrentDirectory() + "\mapas"
         Dim Folder As New System.IO.DirectoryInfo(CurrentDir)
-        Dim Filavailability() As FileInfo = If(Folder.Exists, Folder.GetFiles("*.rpt"), New FileInfo() {})
+        Dim rptFiles() As FileInfo = If(Folder.Exists, Folder.GetFiles("*.rpt"), New FileInfo() {})
         Cb_Modelos.Items.Clear()
-        Dim inFiles As FileInfo
-        For Each inFiles In Filavailability
-            Me.Cb_Modelos.Items.Add(inFiles.Name)
+        Dim rptFile As FileInfo
+        For Each rptFile In rptFiles
+            Me.Cb_Modelos.Items.Add(rptFile.Name)
         Next
         If Cb_Modelos.Items.Count > 0 Then Me.Cb_Modelos.SelectedIndex = 0
     End Sub
