@@ -30,9 +30,9 @@ Public Class EtiquetaSimples
         Dim oL As New Lista
         oL.Lista_Prepara(dtArts)
         oL.Titulo = "Lista de Artigos"
-        Dim [oR] As Record = oL.Lista_Mostra
+        Dim oRegisto As Record = oL.Lista_Mostra
         Try
-            Tb_Codigo.Text = [oR].GetValue("CODIGO").ToString
+            Tb_Codigo.Text = oRegisto.GetValue("CODIGO").ToString
             ' Focus goes back to the code box and Tab is sent so Validating runs on the chosen
             ' code and fills the description.
             Tb_Codigo.Select()
@@ -150,7 +150,7 @@ Public Class EtiquetaSimples
     Private Sub PreencheImpressoras()
         cb_Impressoras.Items.Clear()
         Dim printDoc As New PrintDocument()
-        Dim pName As String = printDoc.PrinterSettings.PrinterName
+        Dim pName As String
         For Each pName In PrinterSettings.InstalledPrinters
             cb_Impressoras.Items.Add(pName)
             ' A new PrintDocument starts on the system default printer, so that entry is
