@@ -20,7 +20,8 @@ Public Module Impressora
         Dim dFim As Date = Now.AddSeconds(30)
         Do While Now < dFim
             For Each sPdf In IO.Directory.GetFiles(sPasta, "*.pdf").Where(Function(f) Not lAntes.Contains(f))
-                If Texto(sPdf).Contains(sTextoEsperado) Then Return oResultado
+                ' a letra do PDF junta "ff" numa ligadura, que o pdftotext não devolve
+                If Texto(sPdf).Replace("ff", "").Contains(sTextoEsperado.Replace("ff", "")) Then Return oResultado
             Next
             Threading.Thread.Sleep(500)
         Loop
